@@ -1,5 +1,5 @@
 <%@ Page Language="vb" AutoEventWireup="false" Inherits="PAssessment_BillsForAssessment"
-    CodeFile="~/PAssessment/BillsForAssessment.aspx.vb" %>
+    CodeBehind="~/PAssessment/BillsForAssessment.aspx.vb" %>
 
 <%@ Import Namespace="DatamateFx40.Common" %>
 
