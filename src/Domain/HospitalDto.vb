@@ -1,0 +1,7 @@
+Namespace Cylaza.Sysatro.CAS.Domain
+
+    Public Class HospitalDto
+        Public Property HospitalDecimal As Integer
+    End Class
+
+End Namespace
