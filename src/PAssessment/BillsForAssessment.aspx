@@ -13,6 +13,9 @@
     <link href="../css/EMRStyle.css" rel="stylesheet" type="text/css" />
     <link href="../css/EMRPatientRecord.css" rel="stylesheet" type="text/css" />
     <link href="../jqueryui/css/cupertino/jquery-ui-1.10.0.custom.css" rel="stylesheet" />
+    <script src="../node_modules/jquery/dist/jquery.min.js" type="text/javascript"></script>
+    <script src="../node_modules/jquery-ui-dist/jquery-ui.min.js" type="text/javascript"></script>
+    <script src="BillsForAssessment.js" type="text/javascript"></script>
 </head>
 <body style="overflow: hidden;">
     <form id="form1" runat="server">

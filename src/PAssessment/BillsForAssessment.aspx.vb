@@ -150,4 +150,14 @@ Partial Public Class PAssessment_BillsForAssessment
         LoadBillsForAssessment()
     End Sub
 
+    'Diagnoses whose description holds the typed text, as [code, description] pairs for the autocomplete of txtDiagnosis.
+    <WebMethod()>
+    Public Shared Function GetDiagnosis(prefixText As String) As List(Of String())
+        Dim lstDiagnosis As New List(Of String())
+        For Each drRow As DataRow In New PAssessmentBLL().GetDiagnosis(prefixText).Rows
+            lstDiagnosis.Add(New String() {CStr(drRow("DG_CODE")), CStr(drRow("DGC_DESC"))})
+        Next
+        Return lstDiagnosis
+    End Function
+
 End Class
