@@ -98,7 +98,7 @@
                         <Columns>
                             <asp:TemplateField HeaderText="Sl#">
                                 <ItemTemplate>
-                                    <asp:Label ID="lblSlno" runat="server" Text='<%# Convert.ToString(Container.DataItemIndex + 1, System.Globalization.CultureInfo.CurrentCulture) %>'></asp:Label>
+                                    <asp:Label ID="lblSlno" runat="server" Text='<%# Convert.ToString(grdResults.PageIndex * grdResults.PageSize + Container.DisplayIndex + 1, System.Globalization.CultureInfo.CurrentCulture) %>'></asp:Label>
                                 </ItemTemplate>
                             </asp:TemplateField>
                             <asp:BoundField DataField="PT_NO" HeaderText="Patient ID" HeaderStyle-HorizontalAlign="Left" />
