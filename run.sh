@@ -6,11 +6,13 @@
 set -e
 cd "$(dirname "$(readlink -f "$0")")"
 ROOT=$PWD RUN=$PWD/.run PGBIN=$(ls -d /usr/lib/postgresql/*/bin | tail -1)
+# The cluster lives where the postgres user can reach it whatever the checkout's folder allows.
+PGDATA=/tmp/pending-assessment-pg-$(echo "$ROOT" | md5sum | cut -c1-8)
 
 stop() {
     [ -f "$RUN/nginx.pid" ] && nginx -c "$RUN/nginx.conf" -s stop
     [ -f "$RUN/fastcgi.pid" ] && kill "$(cat "$RUN/fastcgi.pid")" && rm "$RUN/fastcgi.pid"
-    [ -f "$RUN/pg/postmaster.pid" ] && runuser -u postgres -- "$PGBIN/pg_ctl" -D "$RUN/pg" -m fast -w stop >/dev/null
+    [ -f "$PGDATA/postmaster.pid" ] && runuser -u postgres -- "$PGBIN/pg_ctl" -D "$PGDATA" -m fast -w stop >/dev/null
     return 0
 }
 
@@ -19,12 +21,12 @@ start() {
     dotnet build src/App.vbproj -nologo -v q
     (cd src && npm install --no-audit --no-fund --silent)
     mkdir -p "$RUN"
-    if [ ! -d "$RUN/pg" ]; then
-        install -d -o postgres "$RUN/pg"
-        runuser -u postgres -- "$PGBIN/initdb" -D "$RUN/pg" -A trust -U postgres >/dev/null
+    if [ ! -d "$PGDATA" ]; then
+        install -d -o postgres "$PGDATA"
+        runuser -u postgres -- "$PGBIN/initdb" -D "$PGDATA" -A trust -U postgres >/dev/null
         NEWDB=1
     fi
-    runuser -u postgres -- "$PGBIN/pg_ctl" -D "$RUN/pg" -l "$RUN/pg/log" -w start \
+    runuser -u postgres -- "$PGBIN/pg_ctl" -D "$PGDATA" -l "$PGDATA/log" -w start \
         -o "-p 5433 -k /tmp -c listen_addresses=127.0.0.1" >/dev/null
     [ -z "$NEWDB" ] || psql -h 127.0.0.1 -p 5433 -U postgres -q -v ON_ERROR_STOP=1 -f src/App_Data/schema.sql
     cp stubs/Login.aspx src/Login.aspx
@@ -50,6 +52,7 @@ http {
 }
 CONF
     nginx -c "$RUN/nginx.conf"
+    for i in $(seq 60); do curl -sfo /dev/null http://127.0.0.1:8080/Login.aspx && break; sleep 2; done
     echo "Open http://127.0.0.1:8080/PAssessment/BillsForAssessment.aspx?SURFILTER=S1,S2&RoomCatCode=RC1&ADMNFILTER=R1"
 }
 
