@@ -30,7 +30,7 @@ start() {
         -o "-p 5433 -k /tmp -c listen_addresses=127.0.0.1" >/dev/null
     [ -z "$NEWDB" ] || psql -h 127.0.0.1 -p 5433 -U postgres -q -v ON_ERROR_STOP=1 -f src/App_Data/schema.sql
     cp stubs/Login.aspx src/Login.aspx
-    PATH="$ROOT/stubs:$PATH" MONO_IOMAP=all setsid fastcgi-mono-server4 /applications=/:"$ROOT/src" \
+    PATH="$ROOT/stubs:$PATH" setsid fastcgi-mono-server4 /applications=/:"$ROOT/src" \
         /socket=tcp:127.0.0.1:9000 >"$RUN/fastcgi.log" 2>&1 &
     echo $! >"$RUN/fastcgi.pid"
     cat >"$RUN/nginx.conf" <<CONF

@@ -53,9 +53,8 @@ Public Class BillsForAssessmentTests
     End Function
 
     Private Shared Function Post(oClient As HttpClient, sUrl As String, sHtml As String, oFields As Dictionary(Of String, String)) As HttpResponseMessage
-        For Each m As Match In Regex.Matches(sHtml, "type=""hidden"" name=""(__\w+)"" id=""\w+"" value=""([^""]*)""|name=""(__\w+)"" id=""\w+"" type=""hidden"" value=""([^""]*)""")
-            Dim sName As String = m.Groups(1).Value & m.Groups(3).Value
-            If Not oFields.ContainsKey(sName) Then oFields(sName) = WebUtility.HtmlDecode(m.Groups(2).Value & m.Groups(4).Value)
+        For Each m As Match In Regex.Matches(sHtml, "name=""(__\w+)"" id=""\w+"" value=""([^""]*)""")
+            If Not oFields.ContainsKey(m.Groups(1).Value) Then oFields(m.Groups(1).Value) = WebUtility.HtmlDecode(m.Groups(2).Value)
         Next
         Return oClient.PostAsync(sUrl, New FormUrlEncodedContent(oFields)).Result
     End Function
