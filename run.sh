@@ -58,6 +58,6 @@ CONF
 
 case "$1" in
     stop) stop ;;
-    test) start; trap stop EXIT; dotnet test tests/App.Tests ;;
+    test) trap stop EXIT; start; dotnet test tests/App.Tests ;;
     *) start ;;
 esac
