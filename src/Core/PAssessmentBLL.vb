@@ -25,7 +25,7 @@ Namespace Cylaza.Sysatro.CAS.Core
                                 New NpgsqlParameter("text", "%" & sText & "%"))
         End Function
 
-        'sDateCrit: " BETWEEN TO_DATE(..) AND TO_DATE(..) " on the discharge date; sSurgery: "'S1','S2'", bills with any of them.
+        'sDateCrit: " BETWEEN TO_DATE(..) AND TO_DATE(..) ", or " >= TO_DATE(..) " / " <= TO_DATE(..) ", on the discharge date; sSurgery: "'S1','S2'", bills with any of them.
         'An empty argument adds no condition.
         Public Function GetBillsForAssessment(sDateCrit As String, sSurgery As String, sAdmnReason As String, sRoomCat As String, sDiagCode As String) As DataTable
             Dim sSql As String = "SELECT I.PT_NO, I.IP_NO, I.ADMISSIONDATE, I.DISCHARGEDATE, A.RCC_DESC, D.DMN_NETAMT, D.DMN_SURGERY," &

@@ -84,7 +84,9 @@ Partial Public Class PAssessment_BillsForAssessment
             sDateCrit = " BETWEEN TO_DATE('" & dtfrmdischarge.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "','dd/MM/yyyy') "
         End If
         If GF.ConvertToDate(txtToDischarge.Value.Trim, dtTodischarge, "dd/MM/yyyy") Then
-            sDateCrit += " AND TO_DATE('" & dtTodischarge.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "','dd/MM/yyyy') "
+            sDateCrit = If(sDateCrit = "", " <= ", sDateCrit & " AND ") & "TO_DATE('" & dtTodischarge.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "','dd/MM/yyyy') "
+        ElseIf sDateCrit <> "" Then
+            sDateCrit = sDateCrit.Replace(" BETWEEN ", " >= ")
         End If
 
         If Not IsNothing(Request("RoomCatCode")) Then

@@ -111,12 +111,14 @@ Public Class BillsForAssessmentTests
 
     <Theory>
     <InlineData("txtFrmDischarge", "-18", "IP12,IP13,IP14,IP15,IP16,IP17,IP18,IP19,IP20")>
+    <InlineData("txtFrmDischarge", "", "IP99,IP01,IP02,IP03,IP04,IP05,IP06,IP07,IP08,IP09,IP10,IP11,IP12,IP13,IP14,IP15,IP16")>
+    <InlineData("txtToDischarge", "", "IP01,IP02,IP03,IP04,IP05,IP06,IP07,IP08,IP09,IP10,IP11,IP12,IP13,IP14,IP15,IP16,IP17")>
     <InlineData("hidDiagCode", "D1", "IP04,IP08,IP12,IP16,IP20")>
     <InlineData("ChkSurgery", "on", "IP01,IP02,IP03")>
     <InlineData("chkRomCat", "on", "IP02,IP04,IP06,IP08,IP10,IP12,IP14,IP16,IP18,IP20")>
     <InlineData("chkAdmnReason", "on", "IP03,IP06,IP09,IP12,IP15,IP18")>
     Public Sub SearchNarrowsTheListByEachFilter(sField As String, sValue As String, sExpected As String)
-        If sField = "txtFrmDischarge" Then sValue = Today.AddDays(CInt(sValue)).ToString("dd/MM/yyyy")
+        If sField = "txtFrmDischarge" AndAlso sValue <> "" Then sValue = Today.AddDays(CInt(sValue)).ToString("dd/MM/yyyy")
         Assert.Equal(sExpected, IpNos(PostBack(New Dictionary(Of String, String) From {{sField, sValue}})))
     End Sub
 
