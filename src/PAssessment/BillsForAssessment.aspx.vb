@@ -41,7 +41,7 @@ Partial Public Class PAssessment_BillsForAssessment
 
         Dim iDisplayDecimal As Decimal = CType(HPDto.HospitalDecimal, Decimal)
 
-        Dim drResults As New DataTable
+        Dim dtResults As New DataTable
         Dim BllPAssessment As New PAssessmentBLL
         Dim GF As New GenFunction
         Dim dtfrmdischarge, dtTodischarge As Date
@@ -113,10 +113,10 @@ Partial Public Class PAssessment_BillsForAssessment
             lblSurgery.InnerText = "No Surgery Selected !"
         End If
 
-        drResults = BllPAssessment.GetBillsForAssessment(sDateCrit, sSurgery, sAdmnReason, sRoomCat, sDiagCode)
-        If drResults.Rows.Count > 0 Then
+        dtResults = BllPAssessment.GetBillsForAssessment(sDateCrit, sSurgery, sAdmnReason, sRoomCat, sDiagCode)
+        If dtResults.Rows.Count > 0 Then
             GF.RunScript(Me, "$('#divItemSelection').show();", True)
-            grdResults.DataSource = drResults
+            grdResults.DataSource = dtResults
             grdResults.DataBind()
             For nRow As Integer = 0 To grdResults.Rows.Count - 1
                 grdResults.Rows(nRow).Cells(6).Text = FormatNumber(grdResults.Rows(nRow).Cells(6).Text, CInt(iDisplayDecimal), TriState.UseDefault, TriState.UseDefault, TriState.UseDefault)
@@ -126,7 +126,7 @@ Partial Public Class PAssessment_BillsForAssessment
                 grdResults.Rows(nRow).Cells(10).Text = FormatNumber(grdResults.Rows(nRow).Cells(10).Text, CInt(iDisplayDecimal), TriState.UseDefault, TriState.UseDefault, TriState.UseDefault)
             Next
         Else
-            grdResults.DataSource = drResults
+            grdResults.DataSource = dtResults
             grdResults.DataBind()
             RunScript("ShowError('Warning','No Bills Found');", True)
             GF.RunScript(Me, "FromDatePicker();ToDatePicker();", True)
