@@ -20,8 +20,8 @@ Partial Public Class PAssessment_BillsForAssessment
 
             GF.CheckSession()
             If txtToDischarge.Value = "" Then
-                txtToDischarge.Value = CType(Today.Date.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture), String)
-                txtFrmDischarge.Value = CType(Today.Date.AddYears(-1).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture), String)
+                txtToDischarge.Value = Today.Date.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture)
+                txtFrmDischarge.Value = Today.Date.AddYears(-1).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture)
             End If
 
             LoadBillsForAssessment()
@@ -34,14 +34,14 @@ Partial Public Class PAssessment_BillsForAssessment
 
     Private Sub LoadBillsForAssessment()
 
-        Dim HPDto As New HospitalDto
+        Dim HPDto As HospitalDto
         Dim HPBll As New HospitalBLL
         Dim HPCrit As New Criteria
         HPDto = HPBll.Retrieve(HPCrit)(0)
 
-        Dim iDisplayDecimal As Decimal = CType(HPDto.HospitalDecimal, Decimal)
+        Dim iDisplayDecimal As Integer = HPDto.HospitalDecimal
 
-        Dim dtResults As New DataTable
+        Dim dtResults As DataTable
         Dim BllPAssessment As New PAssessmentBLL
         Dim GF As New GenFunction
         Dim dtfrmdischarge, dtTodischarge As Date
@@ -55,11 +55,11 @@ Partial Public Class PAssessment_BillsForAssessment
         For i As Integer = 0 To sSurgCode.Length - 1
             If ChkSurgery.Checked = True Then
 
-                sSurgery = CType(IIf(sSurgery = "", "'" & sSurgCode(i).ToString.Replace("'", "''") & "'", sSurgery & ",'" & sSurgCode(i).ToString.Replace("'", "''") & "'"), String)
+                sSurgery = If(sSurgery = "", "'" & sSurgCode(i).Replace("'", "''") & "'", sSurgery & ",'" & sSurgCode(i).Replace("'", "''") & "'")
 
             End If
-            Dim dtsalldesc As New DataTable
-            dtsalldesc = BllPAssessment.GetAllSurgerysDT(" AND A.SR_CODE ='" & sSurgCode(i).ToString.Replace("'", "''") & "' ")
+            Dim dtsalldesc As DataTable
+            dtsalldesc = BllPAssessment.GetAllSurgerysDT(" AND A.SR_CODE ='" & sSurgCode(i).Replace("'", "''") & "' ")
             If dtsalldesc.Rows.Count > 0 Then
                 salldesc = salldesc + dtsalldesc.Rows(0).Item("SRC_DESC") + " , "
             End If
@@ -105,7 +105,7 @@ Partial Public Class PAssessment_BillsForAssessment
 
         Dim sDiagCode As String = ""
         If hidDiagCode.Value.Trim.Length > 0 Then
-            sDiagCode = CStr(hidDiagCode.Value.Trim)
+            sDiagCode = hidDiagCode.Value.Trim
         End If
         If (salldesc.Trim.Length > 0) Then
             lblSurgery.InnerText = salldesc.Substring(0, salldesc.Trim.Length - 1)
@@ -119,11 +119,11 @@ Partial Public Class PAssessment_BillsForAssessment
             grdResults.DataSource = dtResults
             grdResults.DataBind()
             For nRow As Integer = 0 To grdResults.Rows.Count - 1
-                grdResults.Rows(nRow).Cells(6).Text = FormatNumber(grdResults.Rows(nRow).Cells(6).Text, CInt(iDisplayDecimal), TriState.UseDefault, TriState.UseDefault, TriState.UseDefault)
-                grdResults.Rows(nRow).Cells(7).Text = FormatNumber(grdResults.Rows(nRow).Cells(7).Text, CInt(iDisplayDecimal), TriState.UseDefault, TriState.UseDefault, TriState.UseDefault)
-                grdResults.Rows(nRow).Cells(8).Text = FormatNumber(grdResults.Rows(nRow).Cells(8).Text, CInt(iDisplayDecimal), TriState.UseDefault, TriState.UseDefault, TriState.UseDefault)
-                grdResults.Rows(nRow).Cells(9).Text = FormatNumber(grdResults.Rows(nRow).Cells(9).Text, CInt(iDisplayDecimal), TriState.UseDefault, TriState.UseDefault, TriState.UseDefault)
-                grdResults.Rows(nRow).Cells(10).Text = FormatNumber(grdResults.Rows(nRow).Cells(10).Text, CInt(iDisplayDecimal), TriState.UseDefault, TriState.UseDefault, TriState.UseDefault)
+                grdResults.Rows(nRow).Cells(6).Text = FormatNumber(grdResults.Rows(nRow).Cells(6).Text, iDisplayDecimal)
+                grdResults.Rows(nRow).Cells(7).Text = FormatNumber(grdResults.Rows(nRow).Cells(7).Text, iDisplayDecimal)
+                grdResults.Rows(nRow).Cells(8).Text = FormatNumber(grdResults.Rows(nRow).Cells(8).Text, iDisplayDecimal)
+                grdResults.Rows(nRow).Cells(9).Text = FormatNumber(grdResults.Rows(nRow).Cells(9).Text, iDisplayDecimal)
+                grdResults.Rows(nRow).Cells(10).Text = FormatNumber(grdResults.Rows(nRow).Cells(10).Text, iDisplayDecimal)
             Next
         Else
             grdResults.DataSource = dtResults
